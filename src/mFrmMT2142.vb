@@ -313,7 +313,7 @@ Public Class mFrmMT2142
 
             .CntHP.mcntHP_Init()
             .CntHP.mcntHP_NAME(0) = ModMT2142_Main.gHeaderTitle
-            .CntHP.mcntHP_NAME(1) = ModMT2142_Main.gstrName
+            .CntHP.mcntHP_NAME(1) = ModMT2142_Main.gstrIni名称
             .CntHP.mcntHP_NAME(2) = ModMT2142_Main.gstrVER
             .CntHP.mcntHP_NAME(3) = "店舗番号:"
             .CntHP.mcntHP_NAME(4) = Format(ModMT2142_Main.gintIni店舗, "####0")

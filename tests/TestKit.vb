@@ -1,0 +1,144 @@
+''' <summary>
+''' The tests' one shared helper: the settings file, the database rows, and a run of the program
+''' from its own start (Application.Run of mFrmMT2142, as Main does) with a timer that plays the
+''' user's steps and answers message boxes and file dialogs.
+''' </summary>
+Module TestKit
+
+    Public ReadOnly gstrIni As String = Application.StartupPath & "/INI/MT2142_初期設定.xml"
+    Public ReadOnly gstrDef As String = Application.StartupPath & "/INI/MT2142_商品売上詳細.xml"
+    Public ReadOnly gstrOut As String = IO.Path.Combine(IO.Path.GetTempPath(), "mt2142_test")
+
+    ''' <summary>Texts of the message boxes the run showed, in order.</summary>
+    Public gMessages As New List(Of String)
+    ''' <summary>Answer for the next file dialog: a file name, or Nothing to cancel.</summary>
+    Public gstrFileAnswer As String
+    Private mstrShippedIni As String
+
+    ''' <summary>
+    ''' Fresh start: settings as shipped with the given changes, no screen definition file,
+    ''' master rows for company 1, no sales, and the program's module set back to its first
+    ''' state (its fields are dropped by FormClosed).
+    ''' </summary>
+    Public Sub Reset(Optional ByVal intTenpo As Integer = 99999, Optional ByVal intTotalPage As Integer = 0)
+        If mstrShippedIni Is Nothing Then mstrShippedIni = IO.File.ReadAllText(gstrIni, Text.Encoding.GetEncoding("Shift_JIS"))
+        Dim strIni As String = mstrShippedIni.Replace("<Xml処理店舗>99999<", "<Xml処理店舗>" & intTenpo & "<")
+        strIni = strIni.Replace("<XmlTotalPage>0<", "<XmlTotalPage>" & intTotalPage & "<")
+        strIni = strIni.Replace(">/tmp<", ">" & gstrOut & "<")
+        IO.File.WriteAllText(gstrIni, strIni, Text.Encoding.GetEncoding("Shift_JIS"))
+        IO.File.Delete(gstrDef)
+        If IO.Directory.Exists(gstrOut) Then IO.Directory.Delete(gstrOut, True)
+        IO.Directory.CreateDirectory(gstrOut)
+
+        Sql("TRUNCATE systm, sname, tenpo, bunri, bumon, maker, class, syohn, eigyo, urtzm")
+        Sql("INSERT INTO systm VALUES (1, 4, 20)")
+        Sql("INSERT INTO tenpo VALUES (1, 1, '本店'), (1, 2, '駅前店')")
+        Sql("INSERT INTO bumon VALUES (1, 10, '食品'), (1, 20, '雑貨')")
+        Sql("INSERT INTO bunri VALUES (1, 5, '菓子')")
+        Sql("INSERT INTO maker VALUES (1, 7, 'アサヒ')")
+        Sql("INSERT INTO class VALUES (1, 3, '定番')")
+        Sql("INSERT INTO syohn (kaisya, tenpo, cd, name, maker, hinban, colono, sizeno) VALUES (1, 0, 4901, 'せんべい', 7, 'HB-1', 2, 3), (1, 0, 4902, 'タオル', 7, 'HB-2', 0, 0)")
+        Sql("INSERT INTO sname VALUES (1, 1, 2, '赤', 0), (1, 2, 3, 'Ｍ', 0)")
+
+        GetType(ModMT2142_Main).TypeInitializer.Invoke(Nothing, Nothing)
+        gMessages.Clear()
+    End Sub
+
+    Public Sub Sql(ByVal strSQL As String)
+        Using cnn As New Npgsql.NpgsqlConnection("Host=localhost;Database=mt2142;Username=mt2142;Password=mt2142")
+            cnn.Open()
+            Using cmd As New Npgsql.NpgsqlCommand(strSQL, cnn)
+                cmd.ExecuteNonQuery()
+            End Using
+        End Using
+    End Sub
+
+    ''' <summary>One sales row of table urtzm: store, day, 部門, product, then kosu, urkei, dkei and the sale twins.</summary>
+    Public Sub Sale(ByVal intTenpo As Integer, ByVal intYmd As Integer, ByVal intBumon As Integer, ByVal lngSyohn As Long, ByVal ParamArray decFig() As Decimal)
+        Sql(String.Format("INSERT INTO urtzm (tenpo, ymd, bunri, bumon, maker, class, syohn, kosu, urkei, dkei, kosu_s, urkei_s, dkei_s) VALUES ({0}, {1}, 5, {2}, 7, 3, {3}, {4})",
+                          intTenpo, intYmd, intBumon, lngSyohn, String.Join(", ", decFig)))
+    End Sub
+
+    ''' <summary>The print-range dialog while it is shown.</summary>
+    Public Function Dlg() As Frmプリント範囲
+        Return ModMT2142_Main.gFrmプリント範囲
+    End Function
+
+    ''' <summary>A step that presses a function key (with Shift for 13–24) on the dialog.</summary>
+    Public Function Key(ByVal intKey As Integer) As Func(Of Boolean)
+        Return Function()
+                   Dim k As Keys = Keys.F1 + ((intKey - 1) Mod 12)
+                   If intKey > 12 Then k = k Or Keys.Shift
+                   Dlg.GetType().GetMethod("OnKeyDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Dlg, {New KeyEventArgs(k)})
+                   Return True
+               End Function
+    End Function
+
+    ''' <summary>A step that runs an action on the UI thread.</summary>
+    Public Function Act(ByVal subAct As Action) As Func(Of Boolean)
+        Return Function()
+                   subAct()
+                   Return True
+               End Function
+    End Function
+
+    ''' <summary>
+    ''' Runs the program with the command line value as its first value. Each step is tried on
+    ''' a timer tick once the dialog is up and while no message box or file dialog is open; a step
+    ''' that returns False is tried again. Ends with F1 unless the program already ended.
+    ''' </summary>
+    Public Sub Run(ByVal strCommand As String, ByVal ParamArray steps() As Func(Of Boolean))
+        Dim queSteps As New Queue(Of Func(Of Boolean))(steps)
+        Dim exError As Exception = Nothing
+        Dim frm As New mFrmMT2142
+        Dim tmr As New Timer With {.Interval = 50}
+        queSteps.Enqueue(Key(1))
+
+        ' コマンドライン（テストランナーの引数の代わり）
+        AddHandler frm.Load, Sub() ModMT2142_Main.gudtCommandData(1).mstrConnand = strCommand
+
+        AddHandler tmr.Tick,
+            Sub()
+                Try
+                    For Each f As Form In Application.OpenForms
+                        Select Case f.GetType().Name
+                            Case "MessageBoxForm"
+                                gMessages.Add(f.GetType().GetField("msgbox_text", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(f))
+                                f.Close()
+                                Exit Sub
+                            Case "DialogForm"
+                                Dim fd As Object = f.GetType().GetField("owner", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(f)
+                                Dim strField As String = IIf(gstrFileAnswer Is Nothing, "cancelButton", "openSaveButton")
+                                If gstrFileAnswer IsNot Nothing Then CType(FileField(fd, "fileNameComboBox"), ComboBox).Text = gstrFileAnswer
+                                CType(FileField(fd, strField), Button).PerformClick()
+                                Exit Sub
+                        End Select
+                    Next
+                    If queSteps.Count = 0 OrElse Dlg() Is Nothing OrElse Not Dlg.Visible Then Exit Sub
+                    ' 先に取り出すので、ステップが開いたモーダル画面の中でも次のステップが進む
+                    Dim stp As Func(Of Boolean) = queSteps.Dequeue()
+                    If stp() = False Then queSteps = New Queue(Of Func(Of Boolean))({stp}.Concat(queSteps))
+                    ' Mono の待ちループはメッセージが来るまで終了を確かめないので、空のメッセージで起こす
+                    frm.BeginInvoke(New MethodInvoker(Sub() Return))
+                Catch ex As Exception
+                    exError = ex
+                    queSteps.Clear()
+                    queSteps.Enqueue(Key(1))
+                End Try
+            End Sub
+        tmr.Start()
+        Application.Run(frm)
+        tmr.Dispose()
+        If exError IsNot Nothing Then Throw New Exception("step failed", exError)
+    End Sub
+
+    Private Function FileField(ByVal fd As Object, ByVal strName As String) As Object
+        Return GetType(FileDialog).GetField(strName, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(fd)
+    End Function
+
+    ''' <summary>The status line of the dialog's key panel.</summary>
+    Public Function StatusLine() As String
+        Return Dlg.CntFP.mcntFPstrMsg
+    End Function
+
+End Module
