@@ -22,6 +22,7 @@ Public Class mFrmRptPrint
         Select Case ModMT2142_Main.gintPrintType
             Case 1  'プレビュー
                 Me.Text = ModMT2142_Main.gHeaderTitle
+                Me.Size = New Size(1200, 800)
                 Me.WindowState = FormWindowState.Maximized
                 vwrOut = New DataDynamics.ActiveReports.Viewer
                 vwrOut.Dock = DockStyle.Fill

@@ -32,14 +32,12 @@ Namespace DataDynamics.ActiveReports
         Public Sub LoadLayout(ByVal typ As Type, ByVal strResource As String)
             Dim xdc As New System.Xml.XmlDocument
             Dim sec As Section
-            Dim ctl As ARControl
 
             xdc.Load(typ.Assembly.GetManifestResourceStream(strResource))
             For Each xsec As System.Xml.XmlElement In xdc.DocumentElement.SelectNodes("*")
                 sec = fncNew(xsec)
                 For Each xctl As System.Xml.XmlElement In xsec.SelectNodes("*")
-                    ctl = fncNew(xctl)
-                    sec.Controls.Add(ctl)
+                    sec.Controls.Add(fncNew(xctl))
                 Next
                 mlstSections.Add(sec)
             Next
@@ -120,14 +118,21 @@ Namespace DataDynamics.ActiveReports
         ''' <summary>Adds the section's lines, starting a page (with its page header) when needed.</summary>
         Private Sub subEmit(ByVal sec As Section)
             Dim lst As List(Of String) = fncFormat(sec)
+            Dim blnOver As Boolean = mlstPage IsNot Nothing AndAlso mlstPage.Count + lst.Count > mintPageLines
 
             If lst.Count = 0 Then Exit Sub
-            If mlstPage IsNot Nothing AndAlso mlstPage.Count + lst.Count > mintPageLines Then subClosePage()
+            If blnOver Then subClosePage()
             If mlstPage Is Nothing Then
                 mlstPage = New List(Of String)
                 Document.Pages.Add(mlstPage)
                 mintPageNo += 1
                 mlstPage.AddRange(fncFormat(mlstSections.OfType(Of PageHeader).First))
+                ' 続きの頁には開いているグループの見出しを繰り返す
+                If blnOver Then
+                    For Each hdr As GroupHeader In mlstSections.OfType(Of GroupHeader).Where(Function(h) h.RepeatOnPage)
+                        mlstPage.AddRange(fncFormat(hdr))
+                    Next
+                End If
             End If
             If sec.mstrBookmark <> "" Then
                 Document.Bookmarks.Add(New KeyValuePair(Of Integer, String)(Document.Pages.Count - 1, sec.mstrBookmark))

@@ -15,7 +15,7 @@ Namespace DataDynamics.ActiveReports.Export.Pdf
             If PdfSharp.Fonts.GlobalFontSettings.FontResolver Is Nothing Then
                 PdfSharp.Fonts.GlobalFontSettings.FontResolver = New IpaFontResolver
             End If
-            fnt = New PdfSharp.Drawing.XFont("IPAGothic", 8)
+            fnt = New PdfSharp.Drawing.XFont("IPAGothic", 9)
             For Each lst As List(Of String) In doc.Pages
                 pag = pdf.AddPage
                 pag.Width = PdfSharp.Drawing.XUnit.FromPoint(842)

@@ -81,6 +81,8 @@ Namespace DataDynamics.ActiveReports
         ''' <summary>The field whose change starts a new group.</summary>
         Public DataField As String
         Public NewPage As NewPage
+        ''' <summary>Printed again at the top of each page the group runs on to.</summary>
+        Public RepeatOnPage As Boolean
     End Class
 
     Public Class Detail

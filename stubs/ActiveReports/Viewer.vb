@@ -10,6 +10,7 @@ Namespace DataDynamics.ActiveReports
             Multiline = True
             [ReadOnly] = True
             WordWrap = False
+            TabStop = False
             ScrollBars = System.Windows.Forms.ScrollBars.Both
             BackColor = System.Drawing.Color.White
             Font = New System.Drawing.Font("IPAGothic", 9)
@@ -18,6 +19,7 @@ Namespace DataDynamics.ActiveReports
         Public WriteOnly Property Document As Document
             Set(ByVal value As Document)
                 Text = String.Join(vbNewLine & New String("="c, 144) & vbNewLine, value.Pages.Select(Function(p) String.Join(vbNewLine, p)))
+                [Select](0, 0)
             End Set
         End Property
     End Class
