@@ -13,6 +13,7 @@ command -v xvfb-run >/dev/null || pkgs="$pkgs xvfb"
 command -v xauth >/dev/null || pkgs="$pkgs xauth"
 [ -n "$(find /usr/share/fonts -name ipag.ttf 2>/dev/null)" ] || pkgs="$pkgs fonts-ipafont-gothic"
 ls /usr/lib/postgresql/*/bin/postgres >/dev/null 2>&1 || pkgs="$pkgs postgresql"
+[ "$mode" != test ] || command -v pdftotext >/dev/null || pkgs="$pkgs poppler-utils"
 if [ -n "$pkgs" ]; then
   apt-get update -qq
   DEBIAN_FRONTEND=noninteractive apt-get install -y -qq $pkgs >/dev/null

@@ -13,4 +13,13 @@ Partial Class mFrmMT2142
         MyBase.WndProc(m)
     End Sub
 
+    ''' <summary>
+    ''' Mono raises Shown even for a form that Load has closed (message 90); .NET does not.
+    ''' </summary>
+    Protected Overrides Sub OnShown(ByVal e As System.EventArgs)
+        If Me.IsDisposed = False Then
+            MyBase.OnShown(e)
+        End If
+    End Sub
+
 End Class

@@ -246,6 +246,8 @@ Public Class mFrmMT2142
         ' Runs after mstrCommand is set, because subXml_to_項目Data splits it into gudtCommandData
         ' at its end.
         Call subXml_画面定義_Read()
+        ' 画面定義エラーで閉じたときは以降の処理をしない
+        If Me.IsDisposed Then Exit Sub
 
         Call ModMT2142_Main.gobjSystm.subシステム_Clear_All()
 

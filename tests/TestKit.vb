@@ -13,12 +13,17 @@ Module TestKit
     Public gMessages As New List(Of String)
     ''' <summary>Answer for the next file dialog: a file name, or Nothing to cancel.</summary>
     Public gstrFileAnswer As String
+    ''' <summary>Answer for the next input box.</summary>
+    Public gstrInputAnswer As String
+    Private mexError As Exception
+    ''' <summary>True while a posted key press runs; only window steps go on meanwhile.</summary>
+    Private mblnBusy As Boolean
+    Private mlstWindowSteps As New List(Of Func(Of Boolean))
     Private mstrShippedIni As String
 
     ''' <summary>
     ''' Fresh start: settings as shipped with the given changes, no screen definition file,
-    ''' master rows for company 1, no sales, and the program's module set back to its first
-    ''' state (its fields are dropped by FormClosed).
+    ''' master rows for company 1 and no sales.
     ''' </summary>
     Public Sub Reset(Optional ByVal intTenpo As Integer = 99999, Optional ByVal intTotalPage As Integer = 0)
         If mstrShippedIni Is Nothing Then mstrShippedIni = IO.File.ReadAllText(gstrIni, Text.Encoding.GetEncoding("Shift_JIS"))
@@ -29,6 +34,7 @@ Module TestKit
         IO.File.Delete(gstrDef)
         If IO.Directory.Exists(gstrOut) Then IO.Directory.Delete(gstrOut, True)
         IO.Directory.CreateDirectory(gstrOut)
+        Environment.SetEnvironmentVariable("MT2142_SPOOL", gstrOut)
 
         Sql("TRUNCATE systm, sname, tenpo, bunri, bumon, maker, class, syohn, eigyo, urtzm")
         Sql("INSERT INTO systm VALUES (1, 4, 20)")
@@ -39,8 +45,6 @@ Module TestKit
         Sql("INSERT INTO class VALUES (1, 3, '定番')")
         Sql("INSERT INTO syohn (kaisya, tenpo, cd, name, maker, hinban, colono, sizeno) VALUES (1, 0, 4901, 'せんべい', 7, 'HB-1', 2, 3), (1, 0, 4902, 'タオル', 7, 'HB-2', 0, 0)")
         Sql("INSERT INTO sname VALUES (1, 1, 2, '赤', 0), (1, 2, 3, 'Ｍ', 0)")
-
-        GetType(ModMT2142_Main).TypeInitializer.Invoke(Nothing, Nothing)
         gMessages.Clear()
     End Sub
 
@@ -64,14 +68,17 @@ Module TestKit
         Return ModMT2142_Main.gFrmプリント範囲
     End Function
 
-    ''' <summary>A step that presses a function key (with Shift for 13–24) on the dialog.</summary>
+    ''' <summary>
+    ''' A step that presses a function key (with Shift for 13–24) on the dialog. The press is
+    ''' posted, so that the windows it opens run in the program's own loop while later steps go on.
+    ''' </summary>
     Public Function Key(ByVal intKey As Integer) As Func(Of Boolean)
-        Return Function()
-                   Dim k As Keys = Keys.F1 + ((intKey - 1) Mod 12)
-                   If intKey > 12 Then k = k Or Keys.Shift
-                   Dlg.GetType().GetMethod("OnKeyDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Dlg, {New KeyEventArgs(k)})
-                   Return True
-               End Function
+        Return Act(Sub()
+                       Dim k As Keys = Keys.F1 + ((intKey - 1) Mod 12)
+                       If intKey > 12 Then k = k Or Keys.Shift
+                       mblnBusy = True
+                       Dlg.BeginInvoke(Guard(Sub() Dlg.GetType().GetMethod("OnKeyDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Dlg, {New KeyEventArgs(k)})))
+                   End Sub)
     End Function
 
     ''' <summary>A step that runs an action on the UI thread.</summary>
@@ -82,17 +89,44 @@ Module TestKit
                End Function
     End Function
 
+    ''' <summary>A step that waits for an open window of the type, hands it to the action and closes it.</summary>
+    Public Function Window(ByVal strType As String, ByVal subAct As Action(Of Form)) As Func(Of Boolean)
+        Window = Function()
+                   Dim frmFind As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.GetType().Name = strType AndAlso f.Visible)
+                   If frmFind Is Nothing Then Return False
+                   subAct(frmFind)
+                   If Not frmFind.IsDisposed Then frmFind.Close()
+                   Return True
+               End Function
+        mlstWindowSteps.Add(Window)
+    End Function
+
+    Private Function Guard(ByVal subAct As Action) As MethodInvoker
+        Return Sub()
+                   Try
+                       subAct()
+                   Catch ex As Exception
+                       mexError = ex
+                   End Try
+                   mblnBusy = False
+               End Sub
+    End Function
+
     ''' <summary>
     ''' Runs the program with the command line value as its first value. Each step is tried on
-    ''' a timer tick once the dialog is up and while no message box or file dialog is open; a step
-    ''' that returns False is tried again. Ends with F1 unless the program already ended.
+    ''' a timer tick once the dialog is up and while no message box, input box or file dialog is
+    ''' open (those are answered first); a step that returns False is tried again. F1 ends the run
+    ''' unless the program already ended.
     ''' </summary>
     Public Sub Run(ByVal strCommand As String, ByVal ParamArray steps() As Func(Of Boolean))
+        ' モジュールを起動時の状態に戻す（FormClosed が参照を外すため）
+        GetType(ModMT2142_Main).TypeInitializer.Invoke(Nothing, Nothing)
         Dim queSteps As New Queue(Of Func(Of Boolean))(steps)
-        Dim exError As Exception = Nothing
         Dim frm As New mFrmMT2142
         Dim tmr As New Timer With {.Interval = 50}
         queSteps.Enqueue(Key(1))
+        mexError = Nothing
+        mblnBusy = False
 
         ' コマンドライン（テストランナーの引数の代わり）
         AddHandler frm.Load, Sub() ModMT2142_Main.gudtCommandData(1).mstrConnand = strCommand
@@ -112,24 +146,30 @@ Module TestKit
                                 If gstrFileAnswer IsNot Nothing Then CType(FileField(fd, "fileNameComboBox"), ComboBox).Text = gstrFileAnswer
                                 CType(FileField(fd, strField), Button).PerformClick()
                                 Exit Sub
+                            Case "Form"
+                                ' InputBox
+                                f.Controls.OfType(Of TextBox).First().Text = gstrInputAnswer
+                                CType(f.AcceptButton, Button).PerformClick()
+                                Exit Sub
                         End Select
                     Next
+                    If mexError IsNot Nothing AndAlso queSteps.Count > 1 Then
+                        queSteps = New Queue(Of Func(Of Boolean))({Key(1)})
+                    End If
                     If queSteps.Count = 0 OrElse Dlg() Is Nothing OrElse Not Dlg.Visible Then Exit Sub
-                    ' 先に取り出すので、ステップが開いたモーダル画面の中でも次のステップが進む
+                    If mblnBusy AndAlso Not mlstWindowSteps.Contains(queSteps.Peek()) Then Exit Sub
                     Dim stp As Func(Of Boolean) = queSteps.Dequeue()
                     If stp() = False Then queSteps = New Queue(Of Func(Of Boolean))({stp}.Concat(queSteps))
                     ' Mono の待ちループはメッセージが来るまで終了を確かめないので、空のメッセージで起こす
                     frm.BeginInvoke(New MethodInvoker(Sub() Return))
                 Catch ex As Exception
-                    exError = ex
-                    queSteps.Clear()
-                    queSteps.Enqueue(Key(1))
+                    mexError = ex
                 End Try
             End Sub
         tmr.Start()
         Application.Run(frm)
         tmr.Dispose()
-        If exError IsNot Nothing Then Throw New Exception("step failed", exError)
+        If mexError IsNot Nothing Then Throw New Exception("step failed", mexError)
     End Sub
 
     Private Function FileField(ByVal fd As Object, ByVal strName As String) As Object
@@ -139,6 +179,15 @@ Module TestKit
     ''' <summary>The status line of the dialog's key panel.</summary>
     Public Function StatusLine() As String
         Return Dlg.CntFP.mcntFPstrMsg
+    End Function
+
+    ''' <summary>Rows of gdtbMain for one store as "SUB/SYOHN" in table order.</summary>
+    Public Function RowKeys(ByVal intTenpo As Integer) As String
+        Return String.Join(" ", ModMT2142_Main.gdtbMain.Rows.Cast(Of DataRow).Where(Function(r) r("TENPO") = intTenpo).Select(Function(r) r("SUB") & "/" & r("SYOHN")))
+    End Function
+
+    Public Function IniText() As String
+        Return IO.File.ReadAllText(gstrIni, Text.Encoding.GetEncoding("Shift_JIS"))
     End Function
 
 End Module
