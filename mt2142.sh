@@ -33,7 +33,8 @@ export MT2142_SPOOL=${MT2142_SPOOL:-$PWD/spool}
 if [ "$mode" = test ]; then
   dotnet build tests/MT2142.Tests.vbproj -nologo -v q
   out=tests/bin/Debug/net48
-  cp -r ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net472/. "$out/"
+  packages=$(dotnet nuget locals global-packages --list | sed 's/^[^:]*: *//')
+  cp -r "$packages/xunit.runner.console/2.9.3/tools/net472/." "$out/"
   cd "$out" && xvfb-run -a mono xunit.console.exe MT2142.Tests.dll -parallel none
 else
   dotnet build src/MT2142.vbproj -nologo -v q
