@@ -35,7 +35,7 @@ if [ "$mode" = test ]; then
   out=tests/bin/Debug/net48
   packages=$(dotnet nuget locals global-packages --list | sed 's/^[^:]*: *//')
   cp -r "$packages/xunit.runner.console/2.9.3/tools/net472/." "$out/"
-  cd "$out" && xvfb-run -a mono xunit.console.exe MT2142.Tests.dll -parallel none
+  cd "$out" && timeout 1800 xvfb-run -a mono xunit.console.exe MT2142.Tests.dll -parallel none
 else
   dotnet build src/MT2142.vbproj -nologo -v q
   cd src/bin/Debug/net48

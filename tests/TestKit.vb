@@ -166,9 +166,13 @@ Module TestKit
                     mexError = ex
                 End Try
             End Sub
+        ' 画面の処理で起きた例外もテストの失敗にする
+        Dim hdlError As Threading.ThreadExceptionEventHandler = Sub(o, ev) mexError = ev.Exception
+        AddHandler Application.ThreadException, hdlError
         tmr.Start()
         Application.Run(frm)
         tmr.Dispose()
+        RemoveHandler Application.ThreadException, hdlError
         If mexError IsNot Nothing Then Throw New Exception("step failed", mexError)
     End Sub
 
