@@ -63,6 +63,17 @@ Namespace Global.Frm集計明細
             Next
         End Sub
 
+        ''' <summary>
+        ''' Mono ignores the close of a form while another modal form (here the print-range dialog) is
+        ''' the active one, so a form that closes itself in Load would never return from ShowDialog.
+        ''' Under Mono the query therefore runs here without a modal loop; under .NET as ever.
+        ''' </summary>
+        Public Shadows Function ShowDialog() As DialogResult
+            If Type.GetType("Mono.Runtime") Is Nothing Then Return MyBase.ShowDialog()
+            Call Frm集計明細_Load(Me, EventArgs.Empty)
+            Return DialogResult.OK
+        End Function
+
         ' 機能: 集計（通常売上 urtzm）を gudtOutTable_1 へ
         Private Sub Frm集計明細_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
             Dim lstSelect As New System.Collections.Generic.List(Of String)
@@ -109,7 +120,7 @@ Namespace Global.Frm集計明細
                     End Using
                 End Using
             Finally
-                Me.Close()
+                If Me.Modal Then Me.Close()
             End Try
         End Sub
 

@@ -6,6 +6,18 @@
 Public Class mFrmRptPrint
     Inherits System.Windows.Forms.Form
 
+    ''' <summary>
+    ''' Mono ignores the close of a form while another modal form (here the print-range dialog) is
+    ''' the active one, so a form that closes itself as it is shown would never return from
+    ''' ShowDialog. Under Mono print and PDF therefore run here without a modal loop; the preview,
+    ''' which the user closes, is shown modally as ever.
+    ''' </summary>
+    Public Shadows Function ShowDialog() As DialogResult
+        If Type.GetType("Mono.Runtime") Is Nothing OrElse ModMT2142_Main.gintPrintType = 1 Then Return MyBase.ShowDialog()
+        Call mFrmRptPrint_Load(Me, EventArgs.Empty)
+        Return DialogResult.OK
+    End Function
+
     Private Sub mFrmRptPrint_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim rptOut As RptMT2142_Out
         Dim pdfOut As DataDynamics.ActiveReports.Export.Pdf.PdfExport

@@ -20,6 +20,8 @@ Module TestKit
     Private mblnBusy As Boolean
     Private mlstWindowSteps As New List(Of Func(Of Boolean))
     Private mstrShippedIni As String
+    ''' <summary>The forms visible at the user thread's last two looks.</summary>
+    Private mfrmShown() As Form
 
     ''' <summary>
     ''' Fresh start: settings as shipped with the given changes, no screen definition file,
@@ -69,33 +71,39 @@ Module TestKit
     End Function
 
     ''' <summary>
-    ''' A step that presses a function key (with Shift for 13–24) on the dialog. The press is
-    ''' posted, so that the windows it opens run in the program's own loop while later steps go on.
+    ''' A step that gives the dialog the keyboard and presses a function key (with Shift for 13–24)
+    ''' on it. The press is posted, so that the windows it opens run in the program's own loop
+    ''' while later steps go on.
     ''' </summary>
     Public Function Key(ByVal intKey As Integer) As Func(Of Boolean)
-        Return Act(Sub()
-                       Dim k As Keys = Keys.F1 + ((intKey - 1) Mod 12)
-                       If intKey > 12 Then k = k Or Keys.Shift
-                       mblnBusy = True
-                       Dlg.BeginInvoke(Guard(Sub() Dlg.GetType().GetMethod("OnKeyDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Dlg, {New KeyEventArgs(k)})))
-                   End Sub)
+        Return Function()
+                   Dim k As Keys = Keys.F1 + ((intKey - 1) Mod 12)
+                   If intKey > 12 Then k = k Or Keys.Shift
+                   GiveFocus(Dlg)
+                   mblnBusy = True
+                   Dlg.BeginInvoke(Guard(Sub() Dlg.GetType().GetMethod("OnKeyDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Dlg, {New KeyEventArgs(k)})))
+                   Return True
+               End Function
     End Function
 
     ''' <summary>A step that runs an action on the UI thread.</summary>
     Public Function Act(ByVal subAct As Action) As Func(Of Boolean)
         Return Function()
-                   subAct()
+                   Dlg.Invoke(subAct)
                    Return True
                End Function
     End Function
 
-    ''' <summary>A step that waits for an open window of the type, hands it to the action and closes it.</summary>
+    ''' <summary>A step that waits for a shown window of the type, hands it to the action and closes it.</summary>
     Public Function Window(ByVal strType As String, ByVal subAct As Action(Of Form)) As Func(Of Boolean)
         Window = Function()
-                   Dim frmFind As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.GetType().Name = strType AndAlso f.Visible)
+                   Dim frmFind As Form = mfrmShown.FirstOrDefault(Function(f) f.GetType().Name = strType)
                    If frmFind Is Nothing Then Return False
-                   subAct(frmFind)
-                   If Not frmFind.IsDisposed Then frmFind.Close()
+                   GiveFocus(frmFind)
+                   frmFind.Invoke(Sub()
+                                      subAct(frmFind)
+                                      If Not frmFind.IsDisposed Then frmFind.Close()
+                                  End Sub)
                    Return True
                End Function
         mlstWindowSteps.Add(Window)
@@ -112,66 +120,130 @@ Module TestKit
                End Sub
     End Function
 
+    Private Declare Function XOpenDisplay Lib "libX11.so.6" (ByVal ptrName As IntPtr) As IntPtr
+    Private Declare Function XSetInputFocus Lib "libX11.so.6" (ByVal ptrDisplay As IntPtr, ByVal ptrWindow As IntPtr, ByVal intRevertTo As Integer, ByVal ptrTime As IntPtr) As Integer
+    Private Declare Function XFlush Lib "libX11.so.6" (ByVal ptrDisplay As IntPtr) As Integer
+    Private mptrDisplay As IntPtr
+
     ''' <summary>
-    ''' Runs the program with the command line value as its first value. Each step is tried on
-    ''' a timer tick once the dialog is up and while no message box, input box or file dialog is
-    ''' open (those are answered first); a step that returns False is tried again. F1 ends the run
-    ''' unless the program already ended.
+    ''' Gives the window the keyboard, as the user's click does (there is no window manager), and
+    ''' waits until the program has taken it. Mono ignores the close of a form while another modal
+    ''' form is the active one, so this is the state in which the user meets the program.
+    ''' </summary>
+    Private Sub GiveFocus(ByVal frm As Form)
+        If mptrDisplay = IntPtr.Zero Then mptrDisplay = XOpenDisplay(IntPtr.Zero)
+        XSetInputFocus(mptrDisplay, frm.Handle, 2, IntPtr.Zero)
+        XFlush(mptrDisplay)
+        For intI As Integer = 1 To 40
+            If Form.ActiveForm Is frm Then Exit Sub
+            Threading.Thread.Sleep(50)
+        Next
+    End Sub
+
+    ''' <summary>The visible forms, read from the test's thread while the program may change the list.</summary>
+    Private Function VisibleForms() As Form()
+        Do
+            Try
+                Return Application.OpenForms.Cast(Of Form).Where(Function(f) f.Visible).ToArray()
+            Catch ex As InvalidOperationException
+                ' 一覧が変わっている途中
+            End Try
+        Loop
+    End Function
+
+    ''' <summary>
+    ''' Runs the program with the command line value as its first value. A thread of the test acts
+    ''' as the user: every 50 ms it looks at the windows, and it posts to the program only when it
+    ''' acts, so the program's own message loops get no other messages (a timer on the program's
+    ''' thread would wake them at every tick). It acts only on windows already visible at its
+    ''' previous look, as a user would. Message boxes, input boxes and file dialogs are answered
+    ''' first; a step runs while the dialog is shown and no key is being handled (a window step also
+    ''' meanwhile), and one that returns False is tried again. 30 s with nothing done ends the whole
+    ''' test run as failed, since the program's thread is then stuck.
+    ''' F1 ends the run unless the program already ended.
     ''' </summary>
     Public Sub Run(ByVal strCommand As String, ByVal ParamArray steps() As Func(Of Boolean))
         ' モジュールを起動時の状態に戻す（FormClosed が参照を外すため）
         GetType(ModMT2142_Main).TypeInitializer.Invoke(Nothing, Nothing)
         Dim queSteps As New Queue(Of Func(Of Boolean))(steps)
         Dim frm As New mFrmMT2142
-        Dim tmr As New Timer With {.Interval = 50}
+        Dim lstAnswered As New List(Of Form)
+        Dim blnEnd As Boolean = False
+        Dim datLast As Date = Now
+        Dim frmPrevious() As Form = {}
+        Dim strTest As String = New Diagnostics.StackFrame(1).GetMethod().Name
         queSteps.Enqueue(Key(1))
         mexError = Nothing
         mblnBusy = False
+        mfrmShown = {}
 
         ' コマンドライン（テストランナーの引数の代わり）
         AddHandler frm.Load, Sub() ModMT2142_Main.gudtCommandData(1).mstrConnand = strCommand
 
-        AddHandler tmr.Tick,
+        Dim thdUser As New Threading.Thread(
             Sub()
-                Try
-                    For Each f As Form In Application.OpenForms
-                        Select Case f.GetType().Name
-                            Case "MessageBoxForm"
-                                gMessages.Add(f.GetType().GetField("msgbox_text", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(f))
-                                f.Close()
-                                Exit Sub
-                            Case "DialogForm"
-                                Dim fd As Object = f.GetType().GetField("owner", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(f)
-                                Dim strField As String = IIf(gstrFileAnswer Is Nothing, "cancelButton", "openSaveButton")
-                                If gstrFileAnswer IsNot Nothing Then CType(FileField(fd, "fileNameComboBox"), ComboBox).Text = gstrFileAnswer
-                                CType(FileField(fd, strField), Button).PerformClick()
-                                Exit Sub
-                            Case "Form"
-                                ' InputBox
-                                f.Controls.OfType(Of TextBox).First().Text = gstrInputAnswer
-                                CType(f.AcceptButton, Button).PerformClick()
-                                Exit Sub
-                        End Select
-                    Next
-                    If mexError IsNot Nothing AndAlso queSteps.Count > 1 Then
-                        queSteps = New Queue(Of Func(Of Boolean))({Key(1)})
-                    End If
-                    If queSteps.Count = 0 OrElse Dlg() Is Nothing OrElse Not Dlg.Visible Then Exit Sub
-                    If mblnBusy AndAlso Not mlstWindowSteps.Contains(queSteps.Peek()) Then Exit Sub
-                    Dim stp As Func(Of Boolean) = queSteps.Dequeue()
-                    If stp() = False Then queSteps = New Queue(Of Func(Of Boolean))({stp}.Concat(queSteps))
-                    ' Mono の待ちループはメッセージが来るまで終了を確かめないので、空のメッセージで起こす
-                    frm.BeginInvoke(New MethodInvoker(Sub() Return))
-                Catch ex As Exception
-                    mexError = ex
-                End Try
-            End Sub
+                Do Until blnEnd
+                    Threading.Thread.Sleep(50)
+                    Try
+                        Dim frmVisible() As Form = VisibleForms()
+                        mfrmShown = frmVisible.Intersect(frmPrevious).ToArray()
+                        frmPrevious = frmVisible
+                        Dim frmAnswer As Form = mfrmShown.Except(lstAnswered).FirstOrDefault(Function(f) {"MessageBoxForm", "DialogForm", "Form"}.Contains(f.GetType().Name))
+                        If frmAnswer IsNot Nothing Then
+                            lstAnswered.Add(frmAnswer)
+                            GiveFocus(frmAnswer)
+                            datLast = Now
+                            Select Case frmAnswer.GetType().Name
+                                Case "MessageBoxForm"
+                                    gMessages.Add(frmAnswer.GetType().GetField("msgbox_text", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(frmAnswer))
+                                    frmAnswer.BeginInvoke(New MethodInvoker(AddressOf frmAnswer.Close))
+                                Case "DialogForm"
+                                    Dim fd As Object = frmAnswer.GetType().GetField("owner", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(frmAnswer)
+                                    Dim strFile As String = gstrFileAnswer
+                                    frmAnswer.BeginInvoke(New MethodInvoker(
+                                        Sub()
+                                            If strFile IsNot Nothing Then CType(FileField(fd, "fileNameComboBox"), ComboBox).Text = strFile
+                                            CType(FileField(fd, IIf(strFile Is Nothing, "cancelButton", "openSaveButton")), Button).PerformClick()
+                                        End Sub))
+                                Case Else
+                                    ' InputBox
+                                    Dim strInput As String = gstrInputAnswer
+                                    frmAnswer.BeginInvoke(New MethodInvoker(
+                                        Sub()
+                                            frmAnswer.Controls.OfType(Of TextBox).First().Text = strInput
+                                            CType(frmAnswer.AcceptButton, Button).PerformClick()
+                                        End Sub))
+                            End Select
+                            Continue Do
+                        End If
+                        If Now > datLast.AddSeconds(30) Then
+                            ' 画面のスレッドが戻らないので、テストの実行ごと失敗にする
+                            Console.Error.WriteLine("[FAIL] " & strTest & ": the program did not come back within 30 s; shown: " & String.Join(", ", mfrmShown.Select(Function(f) f.GetType().Name)))
+                            Environment.Exit(1)
+                        End If
+                        If mexError IsNot Nothing AndAlso queSteps.Count > 1 Then
+                            queSteps = New Queue(Of Func(Of Boolean))({Key(1)})
+                        End If
+                        If queSteps.Count = 0 OrElse Not mfrmShown.Contains(Dlg()) Then Continue Do
+                        If mblnBusy AndAlso Not mlstWindowSteps.Contains(queSteps.Peek()) Then Continue Do
+                        Dim stp As Func(Of Boolean) = queSteps.Dequeue()
+                        If stp() = False Then
+                            queSteps = New Queue(Of Func(Of Boolean))({stp}.Concat(queSteps))
+                        Else
+                            datLast = Now
+                        End If
+                    Catch ex As Exception
+                        mexError = ex
+                    End Try
+                Loop
+            End Sub)
         ' 画面の処理で起きた例外もテストの失敗にする
         Dim hdlError As Threading.ThreadExceptionEventHandler = Sub(o, ev) mexError = ev.Exception
         AddHandler Application.ThreadException, hdlError
-        tmr.Start()
+        thdUser.Start()
         Application.Run(frm)
-        tmr.Dispose()
+        blnEnd = True
+        thdUser.Join()
         RemoveHandler Application.ThreadException, hdlError
         If mexError IsNot Nothing Then Throw New Exception("step failed", mexError)
     End Sub
