@@ -19,6 +19,8 @@ if [ -n "$pkgs" ]; then
   DEBIAN_FRONTEND=noninteractive apt-get install -y -qq $pkgs >/dev/null
 fi
 
+# 止まったままのサーバーが残したソケットのロックは、その PID が別のプロセスに使われていると起動を妨げる
+pg_lsclusters -h | grep -q online || rm -f /var/run/postgresql/.s.PGSQL.*.lock
 service postgresql start >/dev/null
 until su postgres -c "psql -qAtc 'select 1'" >/dev/null 2>&1; do sleep 1; done
 su postgres -c "psql -qAtc \"select 1 from pg_roles where rolname='mt2142'\"" | grep -q 1 ||

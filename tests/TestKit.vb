@@ -1,6 +1,6 @@
 ''' <summary>
 ''' The tests' one shared helper: the settings file, the database rows, and a run of the program
-''' from its own start (Application.Run of mFrmMT2142, as Main does) with a timer that plays the
+''' from its own start (Application.Run of mFrmMT2142, as Main does) with a thread that plays the
 ''' user's steps and answers message boxes and file dialogs.
 ''' </summary>
 Module TestKit
@@ -98,8 +98,7 @@ Module TestKit
     Public Function Window(ByVal strType As String, ByVal subAct As Action(Of Form)) As Func(Of Boolean)
         Window = Function()
                    Dim frmFind As Form = mfrmShown.FirstOrDefault(Function(f) f.GetType().Name = strType)
-                   If frmFind Is Nothing Then Return False
-                   GiveFocus(frmFind)
+                   If frmFind Is Nothing OrElse Not GiveFocus(frmFind) Then Return False
                    frmFind.Invoke(Sub()
                                       subAct(frmFind)
                                       If Not frmFind.IsDisposed Then frmFind.Close()
@@ -128,17 +127,19 @@ Module TestKit
     ''' <summary>
     ''' Gives the window the keyboard, as the user's click does (there is no window manager), and
     ''' waits until the program has taken it. Mono ignores the close of a form while another modal
-    ''' form is the active one, so this is the state in which the user meets the program.
+    ''' form is the active one, so this is the state in which the user meets the program. The window
+    ''' may not be mapped yet on a loaded machine, so the user clicks again until it is.
     ''' </summary>
-    Private Sub GiveFocus(ByVal frm As Form)
+    Private Function GiveFocus(ByVal frm As Form) As Boolean
         If mptrDisplay = IntPtr.Zero Then mptrDisplay = XOpenDisplay(IntPtr.Zero)
-        XSetInputFocus(mptrDisplay, frm.Handle, 2, IntPtr.Zero)
-        XFlush(mptrDisplay)
         For intI As Integer = 1 To 40
-            If Form.ActiveForm Is frm Then Exit Sub
+            XSetInputFocus(mptrDisplay, frm.Handle, 2, IntPtr.Zero)
+            XFlush(mptrDisplay)
             Threading.Thread.Sleep(50)
+            If Form.ActiveForm Is frm Then Return True
         Next
-    End Sub
+        Return False
+    End Function
 
     ''' <summary>The visible forms, read from the test's thread while the program may change the list.</summary>
     Private Function VisibleForms() As Form()
@@ -189,9 +190,8 @@ Module TestKit
                         mfrmShown = frmVisible.Intersect(frmPrevious).ToArray()
                         frmPrevious = frmVisible
                         Dim frmAnswer As Form = mfrmShown.Except(lstAnswered).FirstOrDefault(Function(f) {"MessageBoxForm", "DialogForm", "Form"}.Contains(f.GetType().Name))
-                        If frmAnswer IsNot Nothing Then
+                        If frmAnswer IsNot Nothing AndAlso GiveFocus(frmAnswer) Then
                             lstAnswered.Add(frmAnswer)
-                            GiveFocus(frmAnswer)
                             datLast = Now
                             Select Case frmAnswer.GetType().Name
                                 Case "MessageBoxForm"
