@@ -994,7 +994,7 @@ Public Class RptMT2142_Out
                         dtbTitle.Rows.Add(dtbTitlerow)
                     End If
                     If gFrmプリント範囲.gudt項目Data(intI).mintFlag = 10 Or _
-                       gFrmプリント範囲.gudt項目Data(intI).mintFlag = 10 Then
+                       gFrmプリント範囲.gudt項目Data(intI).mintFlag = 11 Then
                         intJ = intJ + 1
 
                         dtbTitlerow = dtbTitle.NewRow()

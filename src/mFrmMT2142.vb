@@ -1606,6 +1606,7 @@ Public Class mFrmMT2142
                     Dim uFrmMT2142_設定 As FrmMT2142_設定
                     uFrmMT2142_設定 = New FrmMT2142_設定
                     uFrmMT2142_設定.ShowDialog()
+                    uFrmMT2142_設定.Dispose()
                     uFrmMT2142_設定 = Nothing
                     .CntFP.cntsubFP_Disp(1)
 
@@ -1628,6 +1629,7 @@ Public Class mFrmMT2142
                             ' with F7.
                             ModMT2142_Main.gintPrintType = 1
                             uFrmPrint.ShowDialog()
+                            uFrmPrint.Dispose()
                             uFrmPrint = Nothing
                         End If
                     End If
@@ -1651,6 +1653,7 @@ Public Class mFrmMT2142
 
                             ModMT2142_Main.gintPrintType = 2
                             uFrmPrint.ShowDialog()
+                            uFrmPrint.Dispose()
                             uFrmPrint = Nothing
 
                             With ModMT2142_Main.gobjCommDB
@@ -1682,6 +1685,7 @@ Public Class mFrmMT2142
                             If intPrintFile = 0 Then
                                 ModMT2142_Main.gintPrintType = 3
                                 uFrmPrint.ShowDialog()
+                                uFrmPrint.Dispose()
                                 uFrmPrint = Nothing
                             End If
                         Else
