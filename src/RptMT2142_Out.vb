@@ -641,7 +641,7 @@ Public Class RptMT2142_Out
                 .mintTENPO = CInt(lblH_TENPO_CD.Text)             '店舗コード
                 ' Only the From date is used, with its slashes removed, so "yyyy/MM/dd" becomes
                 ' "yyyyMMdd".
-                .mintYMD = Replace(CType(gFrmプリント範囲.txt日付From, TextBox).Text, "/", "")  '年月日
+                .mintYMD = Replace(gFrmプリント範囲.txt日付From.Text, "/", "")  '年月日
                 ' gobjEigyo is shared. Its company, store and date are overwritten on every store
                 ' header before the lookup. When the lookup returns False the label stays blank.
                 If .Fnc日付_３天気名称 Then
@@ -986,9 +986,9 @@ Public Class RptMT2142_Out
                         dtbTitlerow = dtbTitle.NewRow()
                         dtbTitlerow.Item("POSY") = gFrmプリント範囲.gudt項目Data(intI).mintPosY
                         dtbTitlerow.Item("NAME") = Replace(gFrmプリント範囲.gudt項目Data(intI).mstrName, "*", "")
-                        dtbTitlerow.Item("FROM") = CType(gFrmプリント範囲.txt店舗From, TextBox).Text
+                        dtbTitlerow.Item("FROM") = gFrmプリント範囲.txt店舗From.Text
                         If gintIni処理店舗 = 99999 Then
-                            dtbTitlerow.Item("TO") = CType(gFrmプリント範囲.txt店舗To, TextBox).Text
+                            dtbTitlerow.Item("TO") = gFrmプリント範囲.txt店舗To.Text
                             dtbTitlerow.Item("TOFLAG") = gFrmプリント範囲.gudt項目Data(intI).mintToTxtFlag
                         End If
                         dtbTitle.Rows.Add(dtbTitlerow)
@@ -1014,8 +1014,8 @@ Public Class RptMT2142_Out
                         dtbTitlerow = dtbTitle.NewRow()
                         dtbTitlerow.Item("POSY") = gFrmプリント範囲.gudt項目Data(intI).mintPosY
                         dtbTitlerow.Item("NAME") = Replace(gFrmプリント範囲.gudt項目Data(intI).mstrName, "*", "")
-                        dtbTitlerow.Item("FROM") = CType(gFrmプリント範囲.txt年月From, TextBox).Text
-                        dtbTitlerow.Item("TO") = CType(gFrmプリント範囲.txt年月To, TextBox).Text
+                        dtbTitlerow.Item("FROM") = gFrmプリント範囲.txt年月From.Text
+                        dtbTitlerow.Item("TO") = gFrmプリント範囲.txt年月To.Text
                         dtbTitlerow.Item("TOFLAG") = gFrmプリント範囲.gudt項目Data(intI).mintToTxtFlag
                         dtbTitle.Rows.Add(dtbTitlerow)
                     End If
@@ -1026,11 +1026,11 @@ Public Class RptMT2142_Out
                         dtbTitlerow = dtbTitle.NewRow()
                         dtbTitlerow.Item("POSY") = gFrmプリント範囲.gudt項目Data(intI).mintPosY
                         dtbTitlerow.Item("NAME") = Replace(gFrmプリント範囲.gudt項目Data(intI).mstrName, "*", "")
-                        dtbTitlerow.Item("FROM") = CType(gFrmプリント範囲.txt日付From, TextBox).Text
+                        dtbTitlerow.Item("FROM") = gFrmプリント範囲.txt日付From.Text
                         ' The end date is stored only when its box is visible; otherwise TOFLAG
                         ' stays 0 and only one date prints.
-                        If CType(gFrmプリント範囲.txt日付To, TextBox).Visible = True Then
-                            dtbTitlerow.Item("TO") = CType(gFrmプリント範囲.txt日付To, TextBox).Text
+                        If gFrmプリント範囲.txt日付To.Visible = True Then
+                            dtbTitlerow.Item("TO") = gFrmプリント範囲.txt日付To.Text
                             dtbTitlerow.Item("TOFLAG") = gFrmプリント範囲.gudt項目Data(intI).mintToTxtFlag
                         End If
                         dtbTitle.Rows.Add(dtbTitlerow)
@@ -1041,8 +1041,8 @@ Public Class RptMT2142_Out
                         dtbTitlerow = dtbTitle.NewRow()
                         dtbTitlerow.Item("POSY") = gFrmプリント範囲.gudt項目Data(intI).mintPosY
                         dtbTitlerow.Item("NAME") = Replace(gFrmプリント範囲.gudt項目Data(intI).mstrName, "*", "")
-                        dtbTitlerow.Item("FROM") = CType(gFrmプリント範囲.txt大分類From, TextBox).Text
-                        dtbTitlerow.Item("TO") = CType(gFrmプリント範囲.txt大分類To, TextBox).Text
+                        dtbTitlerow.Item("FROM") = gFrmプリント範囲.txt大分類From.Text
+                        dtbTitlerow.Item("TO") = gFrmプリント範囲.txt大分類To.Text
                         dtbTitlerow.Item("TOFLAG") = gFrmプリント範囲.gudt項目Data(intI).mintToTxtFlag
                         dtbTitle.Rows.Add(dtbTitlerow)
                     End If
@@ -1052,8 +1052,8 @@ Public Class RptMT2142_Out
                         dtbTitlerow = dtbTitle.NewRow()
                         dtbTitlerow.Item("POSY") = gFrmプリント範囲.gudt項目Data(intI).mintPosY
                         dtbTitlerow.Item("NAME") = Replace(gFrmプリント範囲.gudt項目Data(intI).mstrName, "*", "")
-                        dtbTitlerow.Item("FROM") = CType(gFrmプリント範囲.txt分類From, TextBox).Text
-                        dtbTitlerow.Item("TO") = CType(gFrmプリント範囲.txt分類To, TextBox).Text
+                        dtbTitlerow.Item("FROM") = gFrmプリント範囲.txt分類From.Text
+                        dtbTitlerow.Item("TO") = gFrmプリント範囲.txt分類To.Text
                         dtbTitlerow.Item("TOFLAG") = gFrmプリント範囲.gudt項目Data(intI).mintToTxtFlag
                         dtbTitle.Rows.Add(dtbTitlerow)
                     End If
@@ -1063,8 +1063,8 @@ Public Class RptMT2142_Out
                         dtbTitlerow = dtbTitle.NewRow()
                         dtbTitlerow.Item("POSY") = gFrmプリント範囲.gudt項目Data(intI).mintPosY
                         dtbTitlerow.Item("NAME") = Replace(gFrmプリント範囲.gudt項目Data(intI).mstrName, "*", "")
-                        dtbTitlerow.Item("FROM") = CType(gFrmプリント範囲.txt部門From, TextBox).Text
-                        dtbTitlerow.Item("TO") = CType(gFrmプリント範囲.txt部門To, TextBox).Text
+                        dtbTitlerow.Item("FROM") = gFrmプリント範囲.txt部門From.Text
+                        dtbTitlerow.Item("TO") = gFrmプリント範囲.txt部門To.Text
                         dtbTitlerow.Item("TOFLAG") = gFrmプリント範囲.gudt項目Data(intI).mintToTxtFlag
                         dtbTitle.Rows.Add(dtbTitlerow)
                     End If
@@ -1088,8 +1088,8 @@ Public Class RptMT2142_Out
                         dtbTitlerow = dtbTitle.NewRow()
                         dtbTitlerow.Item("POSY") = gFrmプリント範囲.gudt項目Data(intI).mintPosY
                         dtbTitlerow.Item("NAME") = Replace(gFrmプリント範囲.gudt項目Data(intI).mstrName, "*", "")
-                        dtbTitlerow.Item("FROM") = CType(gFrmプリント範囲.txt仕入先From, TextBox).Text
-                        dtbTitlerow.Item("TO") = CType(gFrmプリント範囲.txt仕入先To, TextBox).Text
+                        dtbTitlerow.Item("FROM") = gFrmプリント範囲.txt仕入先From.Text
+                        dtbTitlerow.Item("TO") = gFrmプリント範囲.txt仕入先To.Text
                         dtbTitlerow.Item("TOFLAG") = gFrmプリント範囲.gudt項目Data(intI).mintToTxtFlag
                         dtbTitle.Rows.Add(dtbTitlerow)
                     End If
@@ -1110,8 +1110,8 @@ Public Class RptMT2142_Out
                         dtbTitlerow = dtbTitle.NewRow()
                         dtbTitlerow.Item("POSY") = gFrmプリント範囲.gudt項目Data(intI).mintPosY
                         dtbTitlerow.Item("NAME") = Replace(gFrmプリント範囲.gudt項目Data(intI).mstrName, "*", "")
-                        dtbTitlerow.Item("FROM") = CType(gFrmプリント範囲.txtメーカーFrom, TextBox).Text
-                        dtbTitlerow.Item("TO") = CType(gFrmプリント範囲.txtメーカーTo, TextBox).Text
+                        dtbTitlerow.Item("FROM") = gFrmプリント範囲.txtメーカーFrom.Text
+                        dtbTitlerow.Item("TO") = gFrmプリント範囲.txtメーカーTo.Text
                         dtbTitlerow.Item("TOFLAG") = gFrmプリント範囲.gudt項目Data(intI).mintToTxtFlag
                         dtbTitle.Rows.Add(dtbTitlerow)
                     End If
@@ -1133,8 +1133,8 @@ Public Class RptMT2142_Out
                         dtbTitlerow = dtbTitle.NewRow()
                         dtbTitlerow.Item("POSY") = gFrmプリント範囲.gudt項目Data(intI).mintPosY
                         dtbTitlerow.Item("NAME") = Replace(gFrmプリント範囲.gudt項目Data(intI).mstrName, "*", "")
-                        dtbTitlerow.Item("FROM") = CType(gFrmプリント範囲.txt商品From, TextBox).Text
-                        dtbTitlerow.Item("TO") = CType(gFrmプリント範囲.txt商品To, TextBox).Text
+                        dtbTitlerow.Item("FROM") = gFrmプリント範囲.txt商品From.Text
+                        dtbTitlerow.Item("TO") = gFrmプリント範囲.txt商品To.Text
                         dtbTitlerow.Item("TOFLAG") = gFrmプリント範囲.gudt項目Data(intI).mintToTxtFlag
                         dtbTitle.Rows.Add(dtbTitlerow)
                     End If
@@ -1144,8 +1144,8 @@ Public Class RptMT2142_Out
                         dtbTitlerow = dtbTitle.NewRow()
                         dtbTitlerow.Item("POSY") = gFrmプリント範囲.gudt項目Data(intI).mintPosY
                         dtbTitlerow.Item("NAME") = Replace(gFrmプリント範囲.gudt項目Data(intI).mstrName, "*", "")
-                        dtbTitlerow.Item("FROM") = CType(gFrmプリント範囲.txt得意先From, TextBox).Text
-                        dtbTitlerow.Item("TO") = CType(gFrmプリント範囲.txt得意先To, TextBox).Text
+                        dtbTitlerow.Item("FROM") = gFrmプリント範囲.txt得意先From.Text
+                        dtbTitlerow.Item("TO") = gFrmプリント範囲.txt得意先To.Text
                         dtbTitlerow.Item("TOFLAG") = gFrmプリント範囲.gudt項目Data(intI).mintToTxtFlag
                         dtbTitle.Rows.Add(dtbTitlerow)
                     End If
@@ -1155,8 +1155,8 @@ Public Class RptMT2142_Out
                         dtbTitlerow = dtbTitle.NewRow()
                         dtbTitlerow.Item("POSY") = gFrmプリント範囲.gudt項目Data(intI).mintPosY
                         dtbTitlerow.Item("NAME") = Replace(gFrmプリント範囲.gudt項目Data(intI).mstrName, "*", "")
-                        dtbTitlerow.Item("FROM") = CType(gFrmプリント範囲.txt担当者From, TextBox).Text
-                        dtbTitlerow.Item("TO") = CType(gFrmプリント範囲.txt担当者To, TextBox).Text
+                        dtbTitlerow.Item("FROM") = gFrmプリント範囲.txt担当者From.Text
+                        dtbTitlerow.Item("TO") = gFrmプリント範囲.txt担当者To.Text
                         dtbTitlerow.Item("TOFLAG") = gFrmプリント範囲.gudt項目Data(intI).mintToTxtFlag
                         dtbTitle.Rows.Add(dtbTitlerow)
                     End If
@@ -1166,8 +1166,8 @@ Public Class RptMT2142_Out
                         dtbTitlerow = dtbTitle.NewRow()
                         dtbTitlerow.Item("POSY") = gFrmプリント範囲.gudt項目Data(intI).mintPosY
                         dtbTitlerow.Item("NAME") = Replace(gFrmプリント範囲.gudt項目Data(intI).mstrName, "*", "")
-                        dtbTitlerow.Item("FROM") = CType(gFrmプリント範囲.txtクラスFrom, TextBox).Text
-                        dtbTitlerow.Item("TO") = CType(gFrmプリント範囲.txtクラスTo, TextBox).Text
+                        dtbTitlerow.Item("FROM") = gFrmプリント範囲.txtクラスFrom.Text
+                        dtbTitlerow.Item("TO") = gFrmプリント範囲.txtクラスTo.Text
                         dtbTitlerow.Item("TOFLAG") = gFrmプリント範囲.gudt項目Data(intI).mintToTxtFlag
                         dtbTitle.Rows.Add(dtbTitlerow)
                     End If
@@ -1177,8 +1177,8 @@ Public Class RptMT2142_Out
                         dtbTitlerow = dtbTitle.NewRow()
                         dtbTitlerow.Item("POSY") = gFrmプリント範囲.gudt項目Data(intI).mintPosY
                         dtbTitlerow.Item("NAME") = Replace(gFrmプリント範囲.gudt項目Data(intI).mstrName, "*", "")
-                        dtbTitlerow.Item("FROM") = CType(gFrmプリント範囲.txt委託From, TextBox).Text
-                        dtbTitlerow.Item("TO") = CType(gFrmプリント範囲.txt委託To, TextBox).Text
+                        dtbTitlerow.Item("FROM") = gFrmプリント範囲.txt委託From.Text
+                        dtbTitlerow.Item("TO") = gFrmプリント範囲.txt委託To.Text
                         dtbTitlerow.Item("TOFLAG") = gFrmプリント範囲.gudt項目Data(intI).mintToTxtFlag
                         dtbTitle.Rows.Add(dtbTitlerow)
                     End If
@@ -1188,8 +1188,8 @@ Public Class RptMT2142_Out
                         dtbTitlerow = dtbTitle.NewRow()
                         dtbTitlerow.Item("POSY") = gFrmプリント範囲.gudt項目Data(intI).mintPosY
                         dtbTitlerow.Item("NAME") = Replace(gFrmプリント範囲.gudt項目Data(intI).mstrName, "*", "")
-                        dtbTitlerow.Item("FROM") = CType(gFrmプリント範囲.txtレポートFrom, TextBox).Text
-                        dtbTitlerow.Item("TO") = CType(gFrmプリント範囲.txtレポートTo, TextBox).Text
+                        dtbTitlerow.Item("FROM") = gFrmプリント範囲.txtレポートFrom.Text
+                        dtbTitlerow.Item("TO") = gFrmプリント範囲.txtレポートTo.Text
                         dtbTitlerow.Item("TOFLAG") = gFrmプリント範囲.gudt項目Data(intI).mintToTxtFlag
                         dtbTitle.Rows.Add(dtbTitlerow)
                     End If
@@ -1199,8 +1199,8 @@ Public Class RptMT2142_Out
                         dtbTitlerow = dtbTitle.NewRow()
                         dtbTitlerow.Item("POSY") = gFrmプリント範囲.gudt項目Data(intI).mintPosY
                         dtbTitlerow.Item("NAME") = Replace(gFrmプリント範囲.gudt項目Data(intI).mstrName, "*", "")
-                        dtbTitlerow.Item("FROM") = CType(gFrmプリント範囲.txtレジFrom, TextBox).Text
-                        dtbTitlerow.Item("TO") = CType(gFrmプリント範囲.txtレジTo, TextBox).Text
+                        dtbTitlerow.Item("FROM") = gFrmプリント範囲.txtレジFrom.Text
+                        dtbTitlerow.Item("TO") = gFrmプリント範囲.txtレジTo.Text
                         dtbTitlerow.Item("TOFLAG") = gFrmプリント範囲.gudt項目Data(intI).mintToTxtFlag
                         dtbTitle.Rows.Add(dtbTitlerow)
                     End If
@@ -1211,8 +1211,8 @@ Public Class RptMT2142_Out
                         dtbTitlerow = dtbTitle.NewRow()
                         dtbTitlerow.Item("POSY") = gFrmプリント範囲.gudt項目Data(intI).mintPosY
                         dtbTitlerow.Item("NAME") = Replace(gFrmプリント範囲.gudt項目Data(intI).mstrName, "*", "")
-                        dtbTitlerow.Item("FROM") = CType(gFrmプリント範囲.txt品番From, TextBox).Text
-                        dtbTitlerow.Item("TO") = CType(gFrmプリント範囲.txt品番to, TextBox).Text
+                        dtbTitlerow.Item("FROM") = gFrmプリント範囲.txt品番From.Text
+                        dtbTitlerow.Item("TO") = gFrmプリント範囲.txt品番to.Text
                         dtbTitlerow.Item("TOFLAG") = gFrmプリント範囲.gudt項目Data(intI).mintToTxtFlag
                         dtbTitle.Rows.Add(dtbTitlerow)
                     End If
@@ -1222,8 +1222,8 @@ Public Class RptMT2142_Out
                         dtbTitlerow = dtbTitle.NewRow()
                         dtbTitlerow.Item("POSY") = gFrmプリント範囲.gudt項目Data(intI).mintPosY
                         dtbTitlerow.Item("NAME") = Replace(gFrmプリント範囲.gudt項目Data(intI).mstrName, "*", "")
-                        dtbTitlerow.Item("FROM") = CType(gFrmプリント範囲.txtカラーFrom, TextBox).Text
-                        dtbTitlerow.Item("TO") = CType(gFrmプリント範囲.txtカラーTo, TextBox).Text
+                        dtbTitlerow.Item("FROM") = gFrmプリント範囲.txtカラーFrom.Text
+                        dtbTitlerow.Item("TO") = gFrmプリント範囲.txtカラーTo.Text
                         dtbTitlerow.Item("TOFLAG") = gFrmプリント範囲.gudt項目Data(intI).mintToTxtFlag
                         dtbTitle.Rows.Add(dtbTitlerow)
                     End If
@@ -1233,8 +1233,8 @@ Public Class RptMT2142_Out
                         dtbTitlerow = dtbTitle.NewRow()
                         dtbTitlerow.Item("POSY") = gFrmプリント範囲.gudt項目Data(intI).mintPosY
                         dtbTitlerow.Item("NAME") = Replace(gFrmプリント範囲.gudt項目Data(intI).mstrName, "*", "")
-                        dtbTitlerow.Item("FROM") = CType(gFrmプリント範囲.txtサイズFrom, TextBox).Text
-                        dtbTitlerow.Item("TO") = CType(gFrmプリント範囲.txtサイズTo, TextBox).Text
+                        dtbTitlerow.Item("FROM") = gFrmプリント範囲.txtサイズFrom.Text
+                        dtbTitlerow.Item("TO") = gFrmプリント範囲.txtサイズTo.Text
                         dtbTitlerow.Item("TOFLAG") = gFrmプリント範囲.gudt項目Data(intI).mintToTxtFlag
                         dtbTitle.Rows.Add(dtbTitlerow)
                     End If
@@ -1244,8 +1244,8 @@ Public Class RptMT2142_Out
                         dtbTitlerow = dtbTitle.NewRow()
                         dtbTitlerow.Item("POSY") = gFrmプリント範囲.gudt項目Data(intI).mintPosY
                         dtbTitlerow.Item("NAME") = Replace(gFrmプリント範囲.gudt項目Data(intI).mstrName, "*", "")
-                        dtbTitlerow.Item("FROM") = CType(gFrmプリント範囲.txt季節From, TextBox).Text
-                        dtbTitlerow.Item("TO") = CType(gFrmプリント範囲.txt季節To, TextBox).Text
+                        dtbTitlerow.Item("FROM") = gFrmプリント範囲.txt季節From.Text
+                        dtbTitlerow.Item("TO") = gFrmプリント範囲.txt季節To.Text
                         dtbTitlerow.Item("TOFLAG") = gFrmプリント範囲.gudt項目Data(intI).mintToTxtFlag
                         dtbTitle.Rows.Add(dtbTitlerow)
                     End If
@@ -1267,8 +1267,8 @@ Public Class RptMT2142_Out
                         dtbTitlerow = dtbTitle.NewRow()
                         dtbTitlerow.Item("POSY") = gFrmプリント範囲.gudt項目Data(intI).mintPosY
                         dtbTitlerow.Item("NAME") = Replace(gFrmプリント範囲.gudt項目Data(intI).mstrName, "*", "")
-                        dtbTitlerow.Item("FROM") = CType(gFrmプリント範囲.txt年月日From, TextBox).Text
-                        dtbTitlerow.Item("TO") = CType(gFrmプリント範囲.txt年月日To, TextBox).Text
+                        dtbTitlerow.Item("FROM") = gFrmプリント範囲.txt年月日From.Text
+                        dtbTitlerow.Item("TO") = gFrmプリント範囲.txt年月日To.Text
                         dtbTitlerow.Item("TOFLAG") = gFrmプリント範囲.gudt項目Data(intI).mintToTxtFlag
                         dtbTitle.Rows.Add(dtbTitlerow)
                     End If
@@ -1278,8 +1278,8 @@ Public Class RptMT2142_Out
                         dtbTitlerow = dtbTitle.NewRow()
                         dtbTitlerow.Item("POSY") = gFrmプリント範囲.gudt項目Data(intI).mintPosY
                         dtbTitlerow.Item("NAME") = Replace(gFrmプリント範囲.gudt項目Data(intI).mstrName, "*", "")
-                        dtbTitlerow.Item("FROM") = CType(gFrmプリント範囲.txt年月日２From, TextBox).Text
-                        dtbTitlerow.Item("TO") = CType(gFrmプリント範囲.txt年月日２To, TextBox).Text
+                        dtbTitlerow.Item("FROM") = gFrmプリント範囲.txt年月日２From.Text
+                        dtbTitlerow.Item("TO") = gFrmプリント範囲.txt年月日２To.Text
                         dtbTitlerow.Item("TOFLAG") = gFrmプリント範囲.gudt項目Data(intI).mintToTxtFlag
                         dtbTitle.Rows.Add(dtbTitlerow)
                     End If
@@ -1289,8 +1289,8 @@ Public Class RptMT2142_Out
                         dtbTitlerow = dtbTitle.NewRow()
                         dtbTitlerow.Item("POSY") = gFrmプリント範囲.gudt項目Data(intI).mintPosY
                         dtbTitlerow.Item("NAME") = Replace(gFrmプリント範囲.gudt項目Data(intI).mstrName, "*", "")
-                        dtbTitlerow.Item("FROM") = CType(gFrmプリント範囲.txt年月日３From, TextBox).Text
-                        dtbTitlerow.Item("TO") = CType(gFrmプリント範囲.txt年月日３To, TextBox).Text
+                        dtbTitlerow.Item("FROM") = gFrmプリント範囲.txt年月日３From.Text
+                        dtbTitlerow.Item("TO") = gFrmプリント範囲.txt年月日３To.Text
                         dtbTitlerow.Item("TOFLAG") = gFrmプリント範囲.gudt項目Data(intI).mintToTxtFlag
                         dtbTitle.Rows.Add(dtbTitlerow)
                     End If
@@ -1300,8 +1300,8 @@ Public Class RptMT2142_Out
                         dtbTitlerow = dtbTitle.NewRow()
                         dtbTitlerow.Item("POSY") = gFrmプリント範囲.gudt項目Data(intI).mintPosY
                         dtbTitlerow.Item("NAME") = Replace(gFrmプリント範囲.gudt項目Data(intI).mstrName, "*", "")
-                        dtbTitlerow.Item("FROM") = CType(gFrmプリント範囲.txt年月日４From, TextBox).Text
-                        dtbTitlerow.Item("TO") = CType(gFrmプリント範囲.txt年月日４To, TextBox).Text
+                        dtbTitlerow.Item("FROM") = gFrmプリント範囲.txt年月日４From.Text
+                        dtbTitlerow.Item("TO") = gFrmプリント範囲.txt年月日４To.Text
                         dtbTitlerow.Item("TOFLAG") = gFrmプリント範囲.gudt項目Data(intI).mintToTxtFlag
                         dtbTitle.Rows.Add(dtbTitlerow)
                     End If
