@@ -20,14 +20,14 @@ Public Class RptMT2142_Out
     ''' Row counter for the alternating Detail background. DataInitialize and every store footer set
     ''' it back to 0.
     ''' </summary>
-    Dim i As Integer = 1
+    Dim mintDetailCnt As Integer = 1
     Dim mintGyo As Integer
     Dim mintDataMax As Integer
     ''' <summary>
     ''' This runs once, when the instance is built and before InitializeReport. So gdtbMain must
     ''' already hold every row when the report is created; rows added later are never fetched.
     ''' </summary>
-    Dim mintDitailMax As Integer = gdtbMain.Rows.Count
+    Dim mintDetailMax As Integer = gdtbMain.Rows.Count
     Dim mintMaxPage As Integer
     Dim mintPage As Integer
     Dim mbln1LinePrint As Boolean   'H16.05.17 add
@@ -435,7 +435,7 @@ Public Class RptMT2142_Out
         Me.Fields.Add("TENPO_NM")
         Me.Fields.Add("HINCOSI")
         '----------------------------------------
-        i = 0
+        mintDetailCnt = 0
         ' Counters for a new run. mintI is not reset here.
         mintPage = 0
         mintGyo = 0
@@ -449,27 +449,18 @@ Public Class RptMT2142_Out
         Me.Fields.Item("DATE").Value = Format(Now(), "印字日時 : yyyy年MM月dd日 HH:mm:ss")
 
         ' Progress slot 0 gets the total row count; FetchData advances slot 1 once per row.
-        gcntFP.mcntFPintPbar(0) = mintDitailMax
+        gcntFP.mcntFPintPbar(0) = mintDetailMax
     End Sub
 
     ''' <summary>
     ''' Called once per row until it sets EOF. It copies row mintI of gdtbMain into the fields, then
     ''' moves mintI on.
     ''' </summary>
-    Private Sub RptMT2142_Out2_FetchData(ByVal sender As Object, _
+    Private Sub RptMT2142_Out_FetchData(ByVal sender As Object, _
        ByVal eArgs As DataDynamics.ActiveReports.ActiveReport.FetchEventArgs) Handles Me.FetchData
-        ' These locals hide the class field i, so nothing in FetchData touches the banding counter
-        ' kept by Detail_Format.
-        Dim i As Integer
-        Dim Y As Integer
-
-        Y = gdtbMain.Columns.Count
-
-        i = 0
-
         ' Past the last row, or at once when gdtbMain is empty, the report ends without reading a
         ' row.
-        If mintI > mintDitailMax - 1 Then
+        If mintI > mintDetailMax - 1 Then
             eArgs.EOF = True
             Exit Sub
         End If
@@ -585,14 +576,14 @@ Public Class RptMT2142_Out
         ' The store name is taken from the header label of the current store group.
         Me.Detail.AddBookmark("(店舗：" & txtTENPO_KEY.Text & ")" & lblH_TENPO_NM.Text & "\(商品：" & txtSYOHN_CD.Text & ")" & txtSYOHN_NM.Text)
 
-        ' Even counts get WhiteSmoke and odd counts get white. The store footer sets i to 0, so
+        ' Even counts get WhiteSmoke and odd counts get white. The store footer sets mintDetailCnt to 0, so
         ' each store starts on a WhiteSmoke row.
-        If i Mod 2 = 0 Then
+        If mintDetailCnt Mod 2 = 0 Then
             Detail.BackColor = System.Drawing.Color.WhiteSmoke
         Else
             Detail.BackColor = System.Drawing.Color.White
         End If
-        i = i + 1
+        mintDetailCnt = mintDetailCnt + 1
     End Sub
 
     ''' <summary>
@@ -619,7 +610,7 @@ Public Class RptMT2142_Out
         ' Percentages for the store footer, then the banding counter is reset for the next store.
         ' The store footer is never hidden, even when all its totals are zero.
         Call Sub店舗_DataSet()
-        i = 0
+        mintDetailCnt = 0
     End Sub
 
     '---------------------------------------------------
@@ -816,7 +807,7 @@ Public Class RptMT2142_Out
         Dim dtbTitlerow As DataRowView
 
         '検索条件
-        Call subdtbTilet_New_Set(dtbTitle)
+        Call subdtbTitle_New_Set(dtbTitle)
 
         '条件数    
         intJ = -1
@@ -944,7 +935,7 @@ Public Class RptMT2142_Out
     '----------------------------------------
     ' 機能:帳票の検索条件用データテーブル作成
     '----------------------------------------
-    Private Sub subdtbTilet_New_Set(ByRef dtbtitle As DataTable)
+    Private Sub subdtbTitle_New_Set(ByRef dtbtitle As DataTable)
         ' Clear removes rows only. The columns are added here, so the table passed in must have
         ' none yet, or Add throws DuplicateNameException.
         dtbtitle.Clear()
