@@ -187,9 +187,9 @@ Public Class mFrmMT2142
         ModMT2142_Main.gintIni週開始曜日 = ModMT2142_Main.gobjCommDB.Xml初期設定.Xml週開始曜日
         ModMT2142_Main.gintIniTotalPage = ModMT2142_Main.gobjCommDB.Xml初期設定.XmlTotalPage
 
-        ' objSNAME to objSNAME4 all point to gobjSNAME, so each lookup overwrites record 0. Every
-        ' result is read straight after its own get, before the next key is set. The keys use main
-        ' 999 with sub keys 40, 49, 50 and 52. A failed lookup keeps the 0 set beforehand.
+        ' objSNAME is gobjSNAME itself, so each lookup overwrites record 0. Every result is read
+        ' straight after its own get, before the next key is set. The keys use main 999 with sub
+        ' keys 40, 49, 50 and 52. A failed lookup keeps the 0 set beforehand.
         Dim objSNAME As clsSNAME.mclsSNAME
         objSNAME = ModMT2142_Main.gobjSNAME
 
@@ -213,31 +213,25 @@ Public Class mFrmMT2142
         'サイズ選択可否フラグ設定
         ModMT2142_Main.gintSize_Select = 0
 
-        Dim objSNAME2 As clsSNAME.mclsSNAME
-        objSNAME2 = ModMT2142_Main.gobjSNAME
-        objSNAME2.mudtSNAME(0).mintKAISYA = ModMT2142_Main.gintIni会社
-        objSNAME2.mudtSNAME(0).mintMAIN = 999
-        objSNAME2.mudtSNAME(0).mlngSUB = 49
-        If objSNAME2.fncその他名_get = True Then
-            ModMT2142_Main.gintColor_Select = objSNAME2.mudtSNAME(0).mdecVALUE1
+        objSNAME.mudtSNAME(0).mintKAISYA = ModMT2142_Main.gintIni会社
+        objSNAME.mudtSNAME(0).mintMAIN = 999
+        objSNAME.mudtSNAME(0).mlngSUB = 49
+        If objSNAME.fncその他名_get = True Then
+            ModMT2142_Main.gintColor_Select = objSNAME.mudtSNAME(0).mdecVALUE1
         End If
 
-        Dim objSNAME3 As clsSNAME.mclsSNAME
-        objSNAME3 = ModMT2142_Main.gobjSNAME
-        objSNAME3.mudtSNAME(0).mintKAISYA = ModMT2142_Main.gintIni会社
-        objSNAME3.mudtSNAME(0).mintMAIN = 999
-        objSNAME3.mudtSNAME(0).mlngSUB = 50
-        If objSNAME3.fncその他名_get = True Then
-            ModMT2142_Main.gintSize_Select = objSNAME3.mudtSNAME(0).mdecVALUE1
+        objSNAME.mudtSNAME(0).mintKAISYA = ModMT2142_Main.gintIni会社
+        objSNAME.mudtSNAME(0).mintMAIN = 999
+        objSNAME.mudtSNAME(0).mlngSUB = 50
+        If objSNAME.fncその他名_get = True Then
+            ModMT2142_Main.gintSize_Select = objSNAME.mudtSNAME(0).mdecVALUE1
         End If
 
-        Dim objSNAME4 As clsSNAME.mclsSNAME
-        objSNAME4 = ModMT2142_Main.gobjSNAME
-        objSNAME4.mudtSNAME(0).mintKAISYA = ModMT2142_Main.gintIni会社
-        objSNAME4.mudtSNAME(0).mintMAIN = 999
-        objSNAME4.mudtSNAME(0).mlngSUB = 52
-        If objSNAME4.fncその他名_get = True Then
-            ModMT2142_Main.gintSENMON = objSNAME4.mudtSNAME(0).mdecVALUE1
+        objSNAME.mudtSNAME(0).mintKAISYA = ModMT2142_Main.gintIni会社
+        objSNAME.mudtSNAME(0).mintMAIN = 999
+        objSNAME.mudtSNAME(0).mlngSUB = 52
+        If objSNAME.fncその他名_get = True Then
+            ModMT2142_Main.gintSENMON = objSNAME.mudtSNAME(0).mdecVALUE1
         End If
 
         'API コマンドライン取得
@@ -715,11 +709,7 @@ Public Class mFrmMT2142
     ''' <summary>
     ''' Reads fields 1 to 30, so a shorter string raises an out-of-range error.
     ''' </summary>
-    Private Sub sub帳票ヘッダー項目定義変換処理(ByVal strData() As String, ByVal intI As Integer)
-        Dim intX As Integer
-
-        intX = intI
-
+    Private Sub sub帳票ヘッダー項目定義変換処理(ByVal strData() As String, ByVal intX As Integer)
         ModMT2142_Main.gudt帳票ヘッダー項目Data(intX).mstrHeaderNm1 = strData(1)
         ModMT2142_Main.gudt帳票ヘッダー項目Data(intX).mstrHeaderNm2 = strData(2)
         ModMT2142_Main.gudt帳票ヘッダー項目Data(intX).mstrHeaderNm3 = strData(3)
@@ -753,11 +743,7 @@ Public Class mFrmMT2142
 
     End Sub
 
-    Private Sub subチェックボックス定義変換処理(ByVal strData() As String, ByVal intI As Integer)
-        Dim intX As Integer
-
-        intX = intI
-
+    Private Sub subチェックボックス定義変換処理(ByVal strData() As String, ByVal intX As Integer)
         ModMT2142_Main.gudtチェックボックス項目Data(intX).mintFlag = strData(1)
         ModMT2142_Main.gudtチェックボックス項目Data(intX).mstrGbxNm = strData(2)
         ModMT2142_Main.gudtチェックボックス項目Data(intX).mintLocationX = strData(3)
@@ -797,11 +783,7 @@ Public Class mFrmMT2142
 
     End Sub
 
-    Private Sub subラジオボックス定義変換処理(ByVal strData() As String, ByVal intI As Integer)
-        Dim intX As Integer
-
-        intX = intI
-
+    Private Sub subラジオボックス定義変換処理(ByVal strData() As String, ByVal intX As Integer)
         ModMT2142_Main.gudtラジオボックス項目Data(intX).mintFlag = strData(1)
         ModMT2142_Main.gudtラジオボックス項目Data(intX).mstrGbxNm = strData(2)
         ModMT2142_Main.gudtラジオボックス項目Data(intX).mintLocationX = strData(3)
@@ -841,11 +823,7 @@ Public Class mFrmMT2142
 
     End Sub
 
-    Private Sub sub各項目定義変換処理(ByVal strData() As String, ByVal intI As Integer)
-        Dim intX As Integer
-
-        intX = intI
-
+    Private Sub sub各項目定義変換処理(ByVal strData() As String, ByVal intX As Integer)
         ModMT2142_Main.gudt項目Data(intX).mstrName = strData(1)
         ModMT2142_Main.gudt項目Data(intX).mintFlag = strData(2)
         ModMT2142_Main.gudt項目Data(intX).mintKey = strData(3)
@@ -873,7 +851,6 @@ Public Class mFrmMT2142
     ''' the default name, title 商 品 別 売 上 詳 細 表 gives 商品別売上詳細表_, then gstrPGMID and .csv.
     ''' </summary>
     Private Sub subＣＳＶ書出処理()
-        Dim rtn As String
         Dim intP As Integer
 
 
@@ -901,7 +878,6 @@ Public Class mFrmMT2142
 
         ModMT2142_Main.gobjCommDB.pfcCSV_Write_Main()
 
-        rtn = ModMT2142_Main.gobjCommDB.mstrCSV_Write_File_Name
         intP = ModMT2142_Main.gobjCommDB.mintCSV_Write_Status
         '0=OK 1=Cancel 2=ファイル名エラー 9=他エラー
 
@@ -1053,12 +1029,9 @@ Public Class mFrmMT2142
     Private Function fncCSV_Write_Item() As Boolean
 
         Dim rtn As Boolean
-        Dim mintCol As Integer '列数
         Dim mintPrintCnt As Integer '出力数
 
-        mintCol = ModMT2142_Main.gdtbMain.Columns.Count()
         mintPrintCnt = 0
-        Dim Data(0) As Object
 
 
         ModMT2142_Main.gFrmプリント範囲.CntFP.mcntFPintPbar(0) = ModMT2142_Main.gdtbMain.Rows.Count
@@ -1967,7 +1940,6 @@ Public Class mFrmMT2142
     ''' bad name, anything else another error.
     ''' </summary>
     Private Function subPDFFile_Out() As Integer
-        Dim rtn As String
         Dim intP As Integer
 
         ModMT2142_Main.gobjCommDB.mstrCSV_Write_Title = Replace(Replace(ModMT2142_Main.gHeaderTitle, "　", ""), " ", "") & "ＰＤＦ書出し"
@@ -1979,7 +1951,6 @@ Public Class mFrmMT2142
 
         ModMT2142_Main.gobjCommDB.pfcCSV_Write_Main()
 
-        rtn = ModMT2142_Main.gobjCommDB.mstrCSV_Write_File_Name
         intP = ModMT2142_Main.gobjCommDB.mintCSV_Write_Status
         '0=OK 1=Cancel 2=ファイル名エラー 9=他エラー
 
