@@ -1029,20 +1029,20 @@ Public Class mFrmMT2142
     Private Function fncCSV_Write_Item() As Boolean
 
         Dim rtn As Boolean
-        Dim mintPrintCnt As Integer '出力数
+        Dim intPrintCnt As Integer '出力数
 
-        mintPrintCnt = 0
+        intPrintCnt = 0
 
 
         ModMT2142_Main.gFrmプリント範囲.CntFP.mcntFPintPbar(0) = ModMT2142_Main.gdtbMain.Rows.Count
-        ModMT2142_Main.gFrmプリント範囲.CntFP.mcntFPintPbar(1) = mintPrintCnt
+        ModMT2142_Main.gFrmプリント範囲.CntFP.mcntFPintPbar(1) = intPrintCnt
 
         rtn = True
         '行数分ループ
         For Each mRow In ModMT2142_Main.gdtbMain.Rows
 
-            mintPrintCnt = mintPrintCnt + 1
-            ModMT2142_Main.gFrmプリント範囲.CntFP.mcntFPintPbar(1) = mintPrintCnt
+            intPrintCnt = intPrintCnt + 1
+            ModMT2142_Main.gFrmプリント範囲.CntFP.mcntFPintPbar(1) = intPrintCnt
             ModMT2142_Main.gFrmプリント範囲.CntFP.cntsubFP_Disp(6)
 
             '項目データ作成
@@ -1361,14 +1361,14 @@ Public Class mFrmMT2142
     ''' Type 1 files rows as current period and type 2 as last year. Both read gudtOutTable_1, the
     ''' table chosen by gintDataTableNo = 1.
     ''' </summary>
-    Private Sub subdtbData_To_dtbMain_Syori(ByVal Type As Integer)
+    Private Sub subdtbData_To_dtbMain_Syori(ByVal intType As Integer)
         Dim intC As Integer
         Dim intROW As Integer
 
 
         With ModMT2142_Main.gFrm集計明細
 
-            Select Case Type
+            Select Case intType
                 Case 1
                     intROW = .gudtOutTable_1.Rows.Count()
                     For intC = 0 To intROW - 1
@@ -1457,22 +1457,22 @@ Public Class mFrmMT2142
     End Sub
 
     Private Sub subMain_Insert(ByVal intType As Integer)
-        Dim mdrow As DataRow
+        Dim drwNew As DataRow
 
-        mdrow = ModMT2142_Main.gdtbMain.NewRow
+        drwNew = ModMT2142_Main.gdtbMain.NewRow
 
         ' Key columns are set and the figures added while the row is still detached, so Rows.Add
         ' checks the primary key once, with final values. Rows.Add rejects a key already present;
         ' callers only get here after Rows.Find returned Nothing.
-        mdrow("TENPO") = ModMT2142_Main.gItemData.intTENPO
-        mdrow("SUB") = ModMT2142_Main.gItemData.intSub
-        mdrow("SYOHN") = ModMT2142_Main.gItemData.lngSyohn
+        drwNew("TENPO") = ModMT2142_Main.gItemData.intTENPO
+        drwNew("SUB") = ModMT2142_Main.gItemData.intSub
+        drwNew("SYOHN") = ModMT2142_Main.gItemData.lngSyohn
 
         ' New rows start from the column defaults of 0, so the same adding code serves both insert
         ' and update.
-        Call subMain_Update(intType, mdrow)
+        Call subMain_Update(intType, drwNew)
 
-        ModMT2142_Main.gdtbMain.Rows.Add(mdrow)
+        ModMT2142_Main.gdtbMain.Rows.Add(drwNew)
 
     End Sub
 
@@ -1653,7 +1653,7 @@ Public Class mFrmMT2142
 
                             ' The PDF file name is chosen first, and the print form runs only when
                             ' that dialog returned status 0.
-                            intPrintFile = Me.subPDFFile_Out()
+                            intPrintFile = Me.fncPDFFile_Out()
 
                             If intPrintFile = 0 Then
                                 ModMT2142_Main.gintPrintType = 3
@@ -1939,7 +1939,7 @@ Public Class mFrmMT2142
     ''' gstrIniPDF_PATH and does not remember the folder. Returns the status: 0 OK, 1 cancelled, 2
     ''' bad name, anything else another error.
     ''' </summary>
-    Private Function subPDFFile_Out() As Integer
+    Private Function fncPDFFile_Out() As Integer
         Dim intP As Integer
 
         ModMT2142_Main.gobjCommDB.mstrCSV_Write_Title = Replace(Replace(ModMT2142_Main.gHeaderTitle, "　", ""), " ", "") & "ＰＤＦ書出し"
@@ -2025,8 +2025,8 @@ Public Class mFrmMT2142
     ''' a product, then sorts. Progress steps 1 to 5 track these stages.
     ''' </summary>
     Private Sub subプリント実行処理()
-        Dim intStart As Long
-        Dim intEnd As Long
+        Dim lngStart As Long
+        Dim lngEnd As Long
         Dim datSyokiDay As Date
         Dim datThisDay As Date
         Dim datEndDate As Date
@@ -2036,8 +2036,8 @@ Public Class mFrmMT2142
         Dim tblTempPrint As DataTable
         Dim dtvPrint As DataView
 
-        intStart = 0
-        intEnd = 0
+        lngStart = 0
+        lngEnd = 0
 
         Call subｿｰﾄ順設定()
 
@@ -2101,23 +2101,23 @@ Public Class mFrmMT2142
                 Case 1
                     ' Text such as yyyy/mm/dd becomes the number yyyymmdd once the slashes are
                     ' dropped.
-                    intStart = Replace(ModMT2142_Main.gFrmプリント範囲.txt日付From.Text, "/", "")
-                    intEnd = Replace(ModMT2142_Main.gFrmプリント範囲.txt日付From.Text, "/", "")
+                    lngStart = Replace(ModMT2142_Main.gFrmプリント範囲.txt日付From.Text, "/", "")
+                    lngEnd = Replace(ModMT2142_Main.gFrmプリント範囲.txt日付From.Text, "/", "")
                 Case 2
-                    intStart = ModMT2142_Main.gobj日付管理.mintStart週日付
-                    intEnd = ModMT2142_Main.gobj日付管理.mintEnd週日付
+                    lngStart = ModMT2142_Main.gobj日付管理.mintStart週日付
+                    lngEnd = ModMT2142_Main.gobj日付管理.mintEnd週日付
                 Case 3
-                    intStart = ModMT2142_Main.gobj日付管理.mintStart月日付
-                    intEnd = ModMT2142_Main.gobj日付管理.mintEnd月日付
+                    lngStart = ModMT2142_Main.gobj日付管理.mintStart月日付
+                    lngEnd = ModMT2142_Main.gobj日付管理.mintEnd月日付
                 Case 4
-                    intStart = ModMT2142_Main.gobj日付管理.mintStart４半日付
-                    intEnd = ModMT2142_Main.gobj日付管理.mintEnd４半日付
+                    lngStart = ModMT2142_Main.gobj日付管理.mintStart４半日付
+                    lngEnd = ModMT2142_Main.gobj日付管理.mintEnd４半日付
                 Case 5
-                    intStart = ModMT2142_Main.gobj日付管理.mintStart年日付
-                    intEnd = ModMT2142_Main.gobj日付管理.mintEnd年日付
+                    lngStart = ModMT2142_Main.gobj日付管理.mintStart年日付
+                    lngEnd = ModMT2142_Main.gobj日付管理.mintEnd年日付
                 Case 6
-                    intStart = Replace(ModMT2142_Main.gFrmプリント範囲.txt日付From.Text, "/", "")
-                    intEnd = Replace(ModMT2142_Main.gFrmプリント範囲.txt日付To.Text, "/", "")
+                    lngStart = Replace(ModMT2142_Main.gFrmプリント範囲.txt日付From.Text, "/", "")
+                    lngEnd = Replace(ModMT2142_Main.gFrmプリント範囲.txt日付To.Text, "/", "")
             End Select
 
             '集計明細
@@ -2128,8 +2128,8 @@ Public Class mFrmMT2142
                     ' The date range goes in after sub集計明細_共通項目作成 has set the other parameters.
                     ' ShowDialog runs the query, and its rows are read from gudtOutTable_1 right
                     ' after.
-                    .gPara基本(1).lngFrom = intStart
-                    .gPara基本(1).lngTo = intEnd
+                    .gPara基本(1).lngFrom = lngStart
+                    .gPara基本(1).lngTo = lngEnd
                     .ShowDialog()
 
                     ' This running count is replaced later; the value that decides output is set
@@ -2170,20 +2170,20 @@ Public Class mFrmMT2142
                     Case 1
                         ' For 日次, the previous-year range is the single date just given to the
                         ' date manager, one year before the base date.
-                        intStart = ModMT2142_Main.gobj日付管理.mintStartDate
-                        intEnd = ModMT2142_Main.gobj日付管理.mintEndDate
+                        lngStart = ModMT2142_Main.gobj日付管理.mintStartDate
+                        lngEnd = ModMT2142_Main.gobj日付管理.mintEndDate
                     Case 2
-                        intStart = ModMT2142_Main.gobj日付管理.mintStart週日付
-                        intEnd = ModMT2142_Main.gobj日付管理.mintEnd週日付
+                        lngStart = ModMT2142_Main.gobj日付管理.mintStart週日付
+                        lngEnd = ModMT2142_Main.gobj日付管理.mintEnd週日付
                     Case 3
-                        intStart = ModMT2142_Main.gobj日付管理.mintStart月日付
-                        intEnd = ModMT2142_Main.gobj日付管理.mintEnd月日付
+                        lngStart = ModMT2142_Main.gobj日付管理.mintStart月日付
+                        lngEnd = ModMT2142_Main.gobj日付管理.mintEnd月日付
                     Case 4
-                        intStart = ModMT2142_Main.gobj日付管理.mintStart４半日付
-                        intEnd = ModMT2142_Main.gobj日付管理.mintEnd４半日付
+                        lngStart = ModMT2142_Main.gobj日付管理.mintStart４半日付
+                        lngEnd = ModMT2142_Main.gobj日付管理.mintEnd４半日付
                     Case 5
-                        intStart = ModMT2142_Main.gobj日付管理.mintStart年日付
-                        intEnd = ModMT2142_Main.gobj日付管理.mintEnd年日付
+                        lngStart = ModMT2142_Main.gobj日付管理.mintStart年日付
+                        lngEnd = ModMT2142_Main.gobj日付管理.mintEnd年日付
                     Case 6
                         ' 期間指定 shifts both From and To back one year, so a range from the 1st to
                         ' the 10th of a month becomes the same days a year earlier.
@@ -2196,13 +2196,13 @@ Public Class mFrmMT2142
 
                         ' The same culture rule applies here. The shifted dates become yyyymmdd
                         ' numbers for the query range.
-                        intStart = CInt(Replace(datSyokiDay, "/", ""))
-                        intEnd = CInt(Replace(datEndDate, "/", ""))
+                        lngStart = CInt(Replace(datSyokiDay, "/", ""))
+                        lngEnd = CInt(Replace(datEndDate, "/", ""))
                 End Select
                 Call sub集計明細_共通項目作成()
                 With ModMT2142_Main.gFrm集計明細
-                    .gPara基本(1).lngFrom = intStart
-                    .gPara基本(1).lngTo = intEnd
+                    .gPara基本(1).lngFrom = lngStart
+                    .gPara基本(1).lngTo = lngEnd
                     .ShowDialog()
 
                     mdecRec_Cnt += .gudtOutTable_1.Rows.Count
