@@ -205,7 +205,7 @@ Module ModMT2142_Main
     End Structure
 
     Public Structure CommandData
-        Dim mstrConnand As String
+        Dim mstrCommand As String
     End Structure
 
     ''' <summary>One query row as subRowData_Syori files it into gdtbMain.</summary>

@@ -446,23 +446,23 @@ Public Class mFrmMT2142
             If .gudtラジオボックス項目Data(intX).mintFlag = 1 Then
                 ' A String compared with = Nothing is also True for an empty string, so an empty
                 ' first value lands here.
-                If ModMT2142_Main.gudtCommandData(1).mstrConnand = Nothing Then
+                If ModMT2142_Main.gudtCommandData(1).mstrCommand = Nothing Then
                     .gudtラジオボックス項目Data(intX).mblnchkNm6_Chk = True
                     Exit Sub
                 End If
 
-                If IsNumeric(ModMT2142_Main.gudtCommandData(1).mstrConnand) = False Then
+                If IsNumeric(ModMT2142_Main.gudtCommandData(1).mstrCommand) = False Then
                     .gudtラジオボックス項目Data(intX).mblnchkNm6_Chk = True
                     Exit Sub
                 Else
                     ' Text with decimals passes IsNumeric and is rounded by CInt, so 4.6 selects
                     ' option 5.
-                    If CInt(ModMT2142_Main.gudtCommandData(1).mstrConnand) = 0 Then
+                    If CInt(ModMT2142_Main.gudtCommandData(1).mstrCommand) = 0 Then
                         .gudtラジオボックス項目Data(intX).mblnchkNm6_Chk = True
                         Exit Sub
                     End If
 
-                    Select Case CInt(ModMT2142_Main.gudtCommandData(1).mstrConnand)
+                    Select Case CInt(ModMT2142_Main.gudtCommandData(1).mstrCommand)
                         Case 1
                             .gudtラジオボックス項目Data(intX).mblnchkNm1_Chk = True
                         Case 2
@@ -693,15 +693,15 @@ Public Class mFrmMT2142
         For intI = 0 To strData.GetUpperBound(0)
             Select Case intI
                 Case 0
-                    ModMT2142_Main.gudtCommandData(1).mstrConnand = strData(0)
+                    ModMT2142_Main.gudtCommandData(1).mstrCommand = strData(0)
                 Case 1
-                    ModMT2142_Main.gudtCommandData(2).mstrConnand = strData(1)
+                    ModMT2142_Main.gudtCommandData(2).mstrCommand = strData(1)
                 Case 2
-                    ModMT2142_Main.gudtCommandData(3).mstrConnand = strData(2)
+                    ModMT2142_Main.gudtCommandData(3).mstrCommand = strData(2)
                 Case 3
-                    ModMT2142_Main.gudtCommandData(4).mstrConnand = strData(3)
+                    ModMT2142_Main.gudtCommandData(4).mstrCommand = strData(3)
                 Case 4
-                    ModMT2142_Main.gudtCommandData(5).mstrConnand = strData(4)
+                    ModMT2142_Main.gudtCommandData(5).mstrCommand = strData(4)
             End Select
         Next
     End Sub

@@ -179,7 +179,7 @@ Module TestKit
         mfrmShown = {}
 
         ' コマンドライン（テストランナーの引数の代わり）
-        AddHandler frm.Load, Sub() ModMT2142_Main.gudtCommandData(1).mstrConnand = strCommand
+        AddHandler frm.Load, Sub() ModMT2142_Main.gudtCommandData(1).mstrCommand = strCommand
 
         Dim thdUser As New Threading.Thread(
             Sub()
