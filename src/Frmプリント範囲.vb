@@ -6,7 +6,7 @@
 Public Class Frmプリント範囲
     Inherits System.Windows.Forms.Form
 
-    Public Event Frmプリント範囲_Out(ByVal e As Integer)
+    Public Event Frmプリント範囲_Out(ByVal intKey As Integer)
     Public Event Frmプリント範囲_ShownGo()
 
     Public CntHP As New cntHP

@@ -1511,11 +1511,11 @@ Public Class mFrmMT2142
     End Sub
 
     ''' <summary>
-    ''' Handles a function key from gFrmプリント範囲, where e is the key number. The three radio groups
-    ''' are read into gintRbnFlag1–3 first, each 0 when nothing is ticked, because every output path
-    ''' below uses them.
+    ''' Handles a function key from gFrmプリント範囲, where intKey is the key number. The three radio
+    ''' groups are read into gintRbnFlag1–3 first, each 0 when nothing is ticked, because every output
+    ''' path below uses them.
     ''' </summary>
-    Private Sub gFrmプリント範囲_Out(ByVal e As Integer)
+    Private Sub gFrmプリント範囲_Out(ByVal intKey As Integer)
 
         Dim uFrmPrint As mFrmRptPrint
         Dim intPrintFile As Integer
@@ -1574,7 +1574,7 @@ Public Class mFrmMT2142
             ModMT2142_Main.gintRbn2_Type = ModMT2142_Main.gintRbnFlag2
             ModMT2142_Main.gintRbn3_Type = ModMT2142_Main.gintRbnFlag3
 
-            Select Case e
+            Select Case intKey
                 Case 17
                     Dim uFrmMT2142_設定 As FrmMT2142_設定
                     uFrmMT2142_設定 = New FrmMT2142_設定
@@ -1686,7 +1686,7 @@ Public Class mFrmMT2142
 
         End With
 
-        e = 0
+        intKey = 0
     End Sub
 
     ''' <summary>
